@@ -4,6 +4,7 @@ Public Class Form1Tests
 
     Private ReadOnly appDir As String = Path.GetDirectoryName(GetType(CWTupdater.Form1).Assembly.Location)
     Private ReadOnly localFile As String = Path.Combine(appDir, "Customize Webtool.exe")
+    Private ReadOnly startedFile As String = Path.Combine(appDir, "started.txt")
     Private ReadOnly root As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Private ReadOnly counterFile As String = Path.Combine(root, "CWTFILES", "counter", "counter.txt")
     Private ReadOnly served As String = Path.Combine(root, "CWTFILES", "cwt_update_standard", "Customize Webtool.exe")
@@ -32,7 +33,7 @@ Public Class Form1Tests
         File.WriteAllText(counterFile, counter)
         File.Delete(localFile)
         If oldCopy Then File.WriteAllText(localFile, "old")
-        File.Delete(Path.Combine(appDir, "started.txt"))
+        File.Delete(startedFile)
         Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim clicker As New Timer With {.Interval = 100}
         AddHandler clicker.Tick, AddressOf ClickSuccessful
@@ -75,11 +76,11 @@ Public Class Form1Tests
     Public Sub FinishLowersCounterStartsNewProgramAndCloses()
         Dim form As CWTupdater.Form1 = Run("2", 30)
         Dim until As Date = Now.AddSeconds(20)
-        While Not File.Exists(Path.Combine(appDir, "started.txt")) AndAlso Now < until
+        While Not File.Exists(startedFile) AndAlso Now < until
             Threading.Thread.Sleep(100)
         End While
         Assert.Equal("2", File.ReadAllText(counterFile))
-        Assert.True(File.Exists(Path.Combine(appDir, "started.txt")))
+        Assert.True(File.Exists(startedFile))
         Assert.True(form.IsDisposed)
     End Sub
 
