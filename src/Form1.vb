@@ -10,6 +10,7 @@ Public Class Form1
         Dim res As HttpWebResponse = ct.GetResponse
         Dim read As New StreamReader(res.GetResponseStream)
         Dim count As String = read.ReadToEnd
+        read.Close()
 
         TextBox1.Text = count.ToString
 
@@ -23,18 +24,20 @@ Public Class Form1
         Dim res As HttpWebResponse = ct.GetResponse
         Dim read As New StreamReader(res.GetResponseStream)
         Dim count As String = read.ReadToEnd
+        read.Close()
 
         TextBox1.Text = count
 
         If TextBox1.Text >= 0 Then
             TextBox1.Text += 1
             Dim up As HttpWebRequest = WebRequest.Create("http://updates.example/CWTFILES/counter/post.php?auth=" & TextBox2.Text & "&w=" & TextBox1.Text)
-            up.GetResponse()
+            up.GetResponse().Close()
 
             Dim localFile As String = Path.Combine(My.Application.Info.DirectoryPath, "Customize Webtool.exe")
 
             Try
                 If IO.File.Exists(localFile) Then
+                    IO.File.Copy(localFile, localFile & ".old", True)
                     IO.File.Delete(localFile)
                     Dim wc As New System.Net.WebClient()
                     AddHandler wc.DownloadProgressChanged, AddressOf OnDownloadProgressChanged
@@ -66,17 +69,18 @@ Public Class Form1
     End Sub
 
     Private Sub OnFileDownloadCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
-        If ProgressBar1.Value = 100 Then
+        If e.Error Is Nothing AndAlso Not e.Cancelled Then
             If MessageBox.Show("Successful", "INFO", MessageBoxButtons.OK, MessageBoxIcon.Information) = Windows.Forms.DialogResult.OK Then
                 Dim ct As HttpWebRequest = WebRequest.Create("http://updates.example/CWTFILES/counter/counter.txt")
                 Dim res As HttpWebResponse = ct.GetResponse
                 Dim read As New StreamReader(res.GetResponseStream)
                 Dim count As String = read.ReadToEnd
+                read.Close()
 
                 TextBox1.Text = count.ToString
                 TextBox1.Text -= 1
                 Dim up As HttpWebRequest = WebRequest.Create("http://updates.example/CWTFILES/counter/post.php?auth=" & TextBox2.Text & "&w=" & TextBox1.Text)
-                up.GetResponse()
+                up.GetResponse().Close()
 
                 Dim localFile As String = Path.Combine(My.Application.Info.DirectoryPath, "Customize Webtool.exe")
                 Process.Start(localFile)
@@ -86,6 +90,17 @@ Public Class Form1
         If e.Cancelled Then
             Exit Sub
         ElseIf e.Error IsNot Nothing Then
+            Dim localFile As String = Path.Combine(My.Application.Info.DirectoryPath, "Customize Webtool.exe")
+            IO.File.Copy(localFile & ".old", localFile, True)
+            Dim ct As HttpWebRequest = WebRequest.Create("http://updates.example/CWTFILES/counter/counter.txt")
+            Dim res As HttpWebResponse = ct.GetResponse
+            Dim read As New StreamReader(res.GetResponseStream)
+            TextBox1.Text = read.ReadToEnd
+            read.Close()
+            TextBox1.Text -= 1
+            Dim up As HttpWebRequest = WebRequest.Create("http://updates.example/CWTFILES/counter/post.php?auth=" & TextBox2.Text & "&w=" & TextBox1.Text)
+            up.GetResponse().Close()
+            MsgBox(e.Error.ToString)
             Exit Sub
         End If
         Exit Sub

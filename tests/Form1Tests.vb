@@ -9,7 +9,7 @@ Public Class Form1Tests
     Private ReadOnly counterFile As String = Path.Combine(root, "CWTFILES", "counter", "counter.txt")
     Private ReadOnly served As String = Path.Combine(root, "CWTFILES", "cwt_update_standard", "Customize Webtool.exe")
     Private ReadOnly server As Net.HttpListener
-    Private boxSeen As Boolean, counterAtBox As String, downloadedAtBox As Boolean, progressAtBox As Integer, labelAtBox As String
+    Private boxSeen As Boolean, errorSeen As Boolean, counterAtBox As String, downloadedAtBox As Boolean, progressAtBox As Integer, labelAtBox As String
 
     Public Sub New()
         Directory.CreateDirectory(Path.GetDirectoryName(counterFile))
@@ -28,15 +28,16 @@ Public Class Form1Tests
         Directory.Delete(root, True)
     End Sub
 
-    ' Shows Form1 with the given counter, pumping messages until it closes or the time is up; clicks OK on "Successful".
+    ' Shows Form1 with the given counter, pumping messages until it closes or the time is up; clicks OK on each message box.
     Private Function Run(ByVal counter As String, ByVal seconds As Integer, Optional ByVal oldCopy As Boolean = True) As CWTupdater.Form1
         File.WriteAllText(counterFile, counter)
         File.Delete(localFile)
+        File.Delete(localFile & ".old")
         If oldCopy Then File.WriteAllText(localFile, "old")
         File.Delete(startedFile)
         Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim clicker As New Timer With {.Interval = 100}
-        AddHandler clicker.Tick, AddressOf ClickSuccessful
+        AddHandler clicker.Tick, AddressOf ClickBoxes
         clicker.Start()
         Dim form As New CWTupdater.Form1()
         form.Show()
@@ -49,15 +50,19 @@ Public Class Form1Tests
         Return form
     End Function
 
-    Private Sub ClickSuccessful(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ClickBoxes(ByVal sender As Object, ByVal e As EventArgs)
         Dim forms() As Form = Application.OpenForms.Cast(Of Form).ToArray()
-        For Each box As Form In forms.Where(Function(f) f.Text = "INFO")
-            Dim main As CWTupdater.Form1 = forms.OfType(Of CWTupdater.Form1).First
-            boxSeen = True
-            counterAtBox = File.ReadAllText(counterFile)
-            downloadedAtBox = File.ReadAllBytes(localFile).SequenceEqual(File.ReadAllBytes(served))
-            progressAtBox = CType(main.Controls("ProgressBar1"), ProgressBar).Value
-            labelAtBox = main.Controls("Label2").Text
+        For Each box As Form In forms.Where(Function(f) Not TypeOf f Is CWTupdater.Form1)
+            If box.Text = "INFO" Then
+                Dim main As CWTupdater.Form1 = forms.OfType(Of CWTupdater.Form1).First
+                boxSeen = True
+                counterAtBox = File.ReadAllText(counterFile)
+                downloadedAtBox = File.ReadAllBytes(localFile).SequenceEqual(File.ReadAllBytes(served))
+                progressAtBox = CType(main.Controls("ProgressBar1"), ProgressBar).Value
+                labelAtBox = main.Controls("Label2").Text
+            Else
+                errorSeen = True
+            End If
             box.Controls.OfType(Of Button).First.PerformClick()
         Next
     End Sub
@@ -85,7 +90,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub NegativeCounterNoLocalCopyOrMissingFileNeverFinish()
+    Public Sub NegativeCounterNoLocalCopyOrFailedDownloadNeverFinish()
         Dim form As CWTupdater.Form1 = Run("-1", 3)
         Assert.Equal("-1", File.ReadAllText(counterFile))
         Assert.Equal("old", File.ReadAllText(localFile))
@@ -97,6 +102,9 @@ Public Class Form1Tests
         File.Delete(served)
         form = Run("2", 3)
         Assert.False(boxSeen)
+        Assert.True(errorSeen)
+        Assert.Equal("old", File.ReadAllText(localFile))
+        Assert.Equal("2", File.ReadAllText(counterFile))
         Assert.False(form.IsDisposed)
         form.Dispose()
     End Sub
