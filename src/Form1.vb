@@ -4,15 +4,13 @@ Public Class Form1
     Dim pass As String = "YOUR_PASS_PHRASE"
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         TextBox1.Text = 0
-        TextBox2.Text = MD5CalcString(pass.ToString + Application.ProductVersion).ToLower
+        TextBox2.Text = MD5CalcString(pass + Application.ProductVersion).ToLower
 
         Dim ct As HttpWebRequest = WebRequest.Create("http://updates.example/CWTFILES/counter/counter.txt")
         Dim res As HttpWebResponse = ct.GetResponse
         Dim read As New StreamReader(res.GetResponseStream)
-        Dim count As String = read.ReadToEnd
+        TextBox1.Text = read.ReadToEnd
         read.Close()
-
-        TextBox1.Text = count.ToString
 
         ProgressBar1.Minimum = 0
         ProgressBar1.Maximum = 100
@@ -23,10 +21,8 @@ Public Class Form1
         Dim ct As HttpWebRequest = WebRequest.Create("http://updates.example/CWTFILES/counter/counter.txt")
         Dim res As HttpWebResponse = ct.GetResponse
         Dim read As New StreamReader(res.GetResponseStream)
-        Dim count As String = read.ReadToEnd
+        TextBox1.Text = read.ReadToEnd
         read.Close()
-
-        TextBox1.Text = count
 
         If TextBox1.Text >= 0 Then
             TextBox1.Text += 1
@@ -60,10 +56,8 @@ Public Class Form1
 
     Private Sub OnDownloadProgressChanged(ByVal sender As Object, ByVal e As System.Net.DownloadProgressChangedEventArgs)
 
-        Dim totalBytesToReceive As Long = e.TotalBytesToReceive
-        Dim bytesReceived As Long = e.BytesReceived
         Dim percentage As Integer = e.ProgressPercentage
-        ProgressBar1.Value = percentage.ToString
+        ProgressBar1.Value = percentage
         Label2.Text = percentage & "%"
 
     End Sub
@@ -74,10 +68,9 @@ Public Class Form1
                 Dim ct As HttpWebRequest = WebRequest.Create("http://updates.example/CWTFILES/counter/counter.txt")
                 Dim res As HttpWebResponse = ct.GetResponse
                 Dim read As New StreamReader(res.GetResponseStream)
-                Dim count As String = read.ReadToEnd
+                TextBox1.Text = read.ReadToEnd
                 read.Close()
 
-                TextBox1.Text = count.ToString
                 TextBox1.Text -= 1
                 Dim up As HttpWebRequest = WebRequest.Create("http://updates.example/CWTFILES/counter/post.php?auth=" & TextBox2.Text & "&w=" & TextBox1.Text)
                 up.GetResponse().Close()
